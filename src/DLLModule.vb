@@ -424,7 +424,7 @@ Module DLLModule
             End If
 
             sSmtpAddress = IIf(IsDBNull(da.Rows(0)("smtpaddress")), "", da.Rows(0)("smtpaddress"))
-            sPortNumber = IIf(IsDBNull(da.Rows(0)("PORTNUMBER")), 0, Val(da.Rows(0)("PORTNUMBER")))
+            sPortNumber = If(IsDBNull(da.Rows(0)("PORTNUMBER")), 0, Val(da.Rows(0)("PORTNUMBER")))
             semailfrom = IIf(IsDBNull(da.Rows(0)("emailfrom")), "", da.Rows(0)("emailfrom"))
             spassword = IIf(IsDBNull(da.Rows(0)("password")), "", da.Rows(0)("password"))
             If IsDBNull(da.Rows(0)("EnableSSL")) Then

@@ -1,5 +1,4 @@
 Imports VB = Microsoft.VisualBasic
-Imports System.String
 Imports MySql.Data.MySqlClient
 
 Partial Public Class POUpdtPOR
@@ -12,6 +11,9 @@ Partial Public Class POUpdtPOR
     Dim CurRec As VariantType
     Dim AddMode As VariantType
     Dim misErrors As VariantType
+    Dim ActiInit As VariantType
+    ' Today's date, or the last saved order's date; RefrForm gives it to a new order.
+    Dim mCurrDate As Date
 
     Dim MQuery As String
     Dim mErrMessage As String

@@ -393,6 +393,10 @@ NxtRec:
         corrcode.Text = mhelp
         corrcode.Focus()
     End Sub
+    Private Sub corrcode_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles corrcode.KeyDown
+        ' F2 opens the vendor list, as the button beside the box does.
+        If e.KeyCode = Keys.F2 Then h_corrcode_Click(sender, e)
+    End Sub
 
 
 End Class

@@ -148,6 +148,64 @@ Partial Public Class POUpdtPOR
                 End With
         End Select
     End Sub
+    ''' <summary>
+    ''' Fills the grid with the order's live lines of this branch, type and number in tranno
+    ''' order; a new order gets the columns and no lines.
+    ''' </summary>
+    Private Sub PopDataGridView1()
+        With DataGridView1
+            If .Columns.Count = 0 Then
+                ' Lines are added with BAdd1 only, so the grid keeps no empty new-row.
+                .AllowUserToAddRows = False
+                For Each mColName As String In Split("itemcode,H_ITEMCODE,itemdesc,packsize,pkngunit,measunit,qtyc,qtyp,qty,rate,amount,discpct,discamnt,staxpct,staxamnt,netamnt,itemremarks", ",")
+                    If mColName = "H_ITEMCODE" Then
+                        .Columns.Add(New DataGridViewButtonColumn With {.Name = mColName, .HeaderText = "", .Text = "...", .UseColumnTextForButtonValue = True, .Width = 30})
+                    Else
+                        .Columns.Add(mColName, mColName)
+                    End If
+                Next
+            End If
+            .Rows.Clear()
+        End With
+        MQuery = "select a.itemcode,b.itemdesc,b.packsize,b.pkngunit,b.measunit,a.qtyc,a.qtyp,a.qty,a.rate,a.amount,"
+        MQuery = MQuery & "a.discpct,a.discamnt,a.staxpct,a.staxamnt,a.netamnt,a.itemremarks "
+        MQuery = MQuery & "from ictran" & sYearTag & " a left join icitems" & sYearTag & " b on b.itemcode=a.itemcode "
+        MQuery = MQuery & "where (a.iscancel is null or a.iscancel<=0) and a.brancode=? and a.vochtype=? and a.vochno=? "
+        MQuery = MQuery & "order by a.tranno"
+        Dim dtLines As DataTable = getdata(dsnCompType, dsnCompStr, MQuery, Val(brancode.Text), vochtype.Text, vochno.Text)
+        For Each mRow As DataRow In dtLines.Rows
+            Dim mRowIndx As Integer = DataGridView1.Rows.Add()
+            For Each mCol As DataColumn In dtLines.Columns
+                DataGridView1.Rows(mRowIndx).Cells(mCol.ColumnName).Value = mRow(mCol)
+            Next
+        Next
+    End Sub
+    Private Sub BAdd1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BAdd1.Click
+        DataGridView1.CurrentCell = DataGridView1.Rows(DataGridView1.Rows.Add()).Cells("itemcode")
+    End Sub
+    Private Sub BDel1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BDel1.Click
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
+        DataGridView1.Rows.Remove(DataGridView1.CurrentRow)
+        Call RefrTotal()
+    End Sub
+    ''' <summary>
+    ''' In add or edit mode, shows the clicked line's item and its stock per store, as ActiForm
+    ''' does.
+    ''' </summary>
+    Private Sub DataGridView1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridView1.Click
+        If AddMode < 1 Or DataGridView1.CurrentRow Is Nothing Then Exit Sub
+        If IsDBNull(DataGridView1.CurrentRow.Cells("itemcode").Value) Then
+            itemcode.Text = 0
+        Else
+            itemcode.Text = Val(DataGridView1.CurrentRow.Cells("itemcode").Value)
+        End If
+        If IsDBNull(DataGridView1.CurrentRow.Cells("itemdesc").Value) Then
+            itemdesc.Text = ""
+        Else
+            itemdesc.Text = Trim(DataGridView1.CurrentRow.Cells("itemdesc").Value)
+        End If
+        ShowStock()
+    End Sub
 
 
 #End Region

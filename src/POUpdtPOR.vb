@@ -100,7 +100,7 @@ Partial Public Class POUpdtPOR
         End Select
 
     End Function
-    Private Sub OEUpdtSLS_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OEUpdtSLS_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim vMn As String = ""
         Dim vMnFileName As String
         Dim vMnVersion As Object
