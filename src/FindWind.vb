@@ -24,7 +24,7 @@ Public Class FindWind
         ' sHelpColWidth holds each column's share of the grid's width in percent, e.g. "20,60,".
         Dim mWidths() As String = Split(sHelpColWidth & "", ",")
         For i As Integer = 0 To Math.Min(mWidths.Length, FindGrid.Columns.Count) - 1
-            If Val(mWidths(i)) > 0 Then FindGrid.Columns(i).Width = FindGrid.Width * Val(mWidths(i)) / 100
+            If Val(mWidths(i)) > 0 Then FindGrid.Columns(i).Width = Me.ClientSize.Width * Val(mWidths(i)) / 100
         Next
     End Sub
     Private Sub FindText_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FindText.TextChanged
