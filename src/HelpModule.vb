@@ -110,6 +110,8 @@ Module HelpModule
                         .ShowDialog()
                     End With
                 End If
+                ' currValu carried the document type, not a number: a closed list returns "".
+                currValu = ""
             Case "PROJCODE"
 				
                 sHelpCapt = "Find : CRM Projects"

@@ -48,11 +48,18 @@ Module TestApp
         Dim seen As New List(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim queue As New Queue(Of Action(Of Form))(answers)
         Dim timer As New Timer With {.Interval = 150}
+        Dim failure As Exception = Nothing
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                        If f.Visible And Not seen.Contains(f) Then
                                            seen.Add(f)
-                                           If queue.Count > 0 Then queue.Dequeue()(f) Else f.Close()
+                                           Try
+                                               If queue.Count > 0 Then queue.Dequeue()(f)
+                                               If f.Visible Then f.Close()
+                                           Catch ex As Exception
+                                               failure = If(failure, ex)
+                                               f.Close()
+                                           End Try
                                        End If
                                    Next
                                End Sub
@@ -62,6 +69,7 @@ Module TestApp
         Finally
             timer.Stop()
         End Try
+        If failure IsNot Nothing Then Throw New Exception("In a dialog: " & failure.Message, failure)
         Assert.Equal(0, queue.Count)
     End Sub
 
