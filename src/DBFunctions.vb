@@ -9,11 +9,19 @@ Module DBFunctions
     Public sServerUid As String = "dbo"
     Public sRelDTTM As String
 
+    ' Set between BeginTran and EndTran: exec_sql then runs on this connection, in this transaction.
+    Private tranCon As DbConnection
+    Private tranObj As DbTransaction
+
     Private Function OpenCommand(ByVal m_type As String, ByVal m_str As String, ByVal m_query As String, ByVal m_values() As Object) As DbCommand
-        Dim con As DbConnection = DbProviderFactories.GetFactory(m_type).CreateConnection()
-        con.ConnectionString = m_str
-        con.Open()
+        Dim con As DbConnection = tranCon
+        If tranObj Is Nothing Then
+            con = DbProviderFactories.GetFactory(m_type).CreateConnection()
+            con.ConnectionString = m_str
+            con.Open()
+        End If
         Dim cmd As DbCommand = con.CreateCommand()
+        cmd.Transaction = tranObj
         cmd.CommandText = m_query
         ' Values are bound in order to the "?" markers of the query.
         For Each v In m_values
@@ -37,7 +45,7 @@ Module DBFunctions
                     da.SelectCommand = cmd
                     da.Fill(getdata)
                 End Using
-                cmd.Connection.Close()
+                If tranObj Is Nothing Then cmd.Connection.Close()
             End Using
         Catch ex As Exception
             sErrMessage = ex.Message
@@ -52,11 +60,41 @@ Module DBFunctions
         Try
             Using cmd As DbCommand = OpenCommand(m_type, m_str, m_query, m_values)
                 cmd.ExecuteNonQuery()
-                cmd.Connection.Close()
+                If tranObj Is Nothing Then cmd.Connection.Close()
             End Using
         Catch ex As Exception
             exec_sql = ex.Message
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Starts a transaction that the exec_sql calls join until EndTran. When it cannot start,
+    ''' the calls open their own connections and report the error themselves.
+    ''' </summary>
+    Public Sub BeginTran(ByVal m_type As String, ByVal m_str As String)
+        Try
+            tranCon = DbProviderFactories.GetFactory(m_type).CreateConnection()
+            tranCon.ConnectionString = m_str
+            tranCon.Open()
+            tranObj = tranCon.BeginTransaction()
+        Catch ex As Exception
+            tranObj = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Commits when m_error is empty, else rolls back; returns m_error, or the commit's error.
+    ''' </summary>
+    Public Function EndTran(ByVal m_error As String) As String
+        EndTran = m_error
+        If tranObj Is Nothing Then Exit Function
+        Try
+            If Len(Trim(m_error)) <= 0 Then tranObj.Commit() Else tranObj.Rollback()
+        Catch ex As Exception
+            EndTran = ex.Message
+        End Try
+        tranCon.Close()
+        tranObj = Nothing
     End Function
 
     ''' <summary>

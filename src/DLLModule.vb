@@ -143,8 +143,7 @@ Module DLLModule
         sUserTag = Trim(sUserTag)
         sDtFormat = "dd/MM/yyyy"
         sDtFormatMMM = "dd/MMM/yyyy"
-        ' hh is a 12-hour hour with no AM/PM marker, so 14:30 formats as 02:30.
-        sDtFmtSaveTm = "yyyy/MM/dd hh:mm"
+        sDtFmtSaveTm = "yyyy/MM/dd HH:mm"
         sTimeFmt = "hh:mm"
         sDtFmtSave = "yyyy/MM/dd"
         sDtMask = "##/##/####"

@@ -229,8 +229,8 @@ Module HelpModule
 				sHelpQuery = "select ctrlcode,ctrldesc from glcontrols" & sYearTag & " "
 				sHelpCond1 = "(iscancel is null or iscancel<=0) and (inactive is null or inactive<=0) "
 				sHelpCond2 = ""
-				sHelpOrder = "acctdesc"
-				sHelpColName = "acctdesc"
+				sHelpOrder = "ctrldesc"
+				sHelpColName = "ctrldesc"
 
                 sHelpRSet = sHelpQuery & "where " & sHelpCond1 & " " & sHelpCond2 & " order by " & sHelpOrder
 				
@@ -362,7 +362,7 @@ Module HelpModule
 				
 				sHelpQuery = "select acctcode,acctdesc from glaccts" & sYearTag & " "
 				sHelpCond1 = "(iscancel is null or iscancel<=0) and brancode=" & Val(oCol) & " and (inactive is null or inactive<=0) and ctrldetl=2 "
-				sHelpCond1 = sHelpCond1 & "and (accttype like '%CASH%' or accttype like '%BANK%' or accttype like '%PETTYCASH%') "
+				sHelpCond1 = sHelpCond1 & "and (accttype like '%BANK%') "
 				sHelpOrder = "acctdesc"
 				sHelpColName = "acctdesc"
 

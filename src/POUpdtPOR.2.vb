@@ -233,9 +233,10 @@ Partial Public Class POUpdtPOR
             misErrors = VariantType.Empty
             mErrMessage = ""
 
-            ' Cancellation marks stock lines, then ledger lines, then the document header. Each
-            ' step runs only if the one before it returned no error message, so the first error is
-            ' the one kept and reported.
+            ' Cancellation marks stock lines, then ledger lines, then the document header, in one
+            ' transaction. Each step runs only if the one before it returned no error message, so
+            ' the first error is the one kept and reported, and all three are rolled back.
+            BeginTran(dsnCompType, dsnCompStr)
             MQuery = "Update ictran" & sYearTag & " set "
             MQuery = MQuery & "iscancel=1 "
             MQuery = MQuery & "Where vochtype='" & MySqlHelper.EscapeString(vochtype.Text) & "' and vochno='" & MySqlHelper.EscapeString(vochno.Text) & "' and brancode=" & Val(brancode.Text) & " "
@@ -259,7 +260,8 @@ Partial Public Class POUpdtPOR
                 mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
             End If
 
-            RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
+            mErrMessage = EndTran(mErrMessage)
+            If Len(Trim(mErrMessage)) <= 0 Then RemoveGLLink(brancode.Text, vochtype.Text, vochno.Text)
 
             If Len(Trim(mErrMessage)) > 0 Then
                 misErrors = misErrors + 1

@@ -71,13 +71,13 @@ Partial Public Class POUpdtPOR
         MQuery = MQuery & "and vochno='" & Replace(Trim(vochno.Text), "'", "''") & "' "
         ' Only the key, cancel and entry columns are written here. The remaining header fields
         ' come from the update below, which runs for new and existing orders alike.
-        If check_tranexist(dsnCompType, dsnCompStr, "glmast", MQuery) Then
+        If check_tranexist(dsnCompType, dsnCompStr, "glmast" & sYearTag, MQuery) Then
         Else
-            MQuery = "Insert Into glmast(brancode,vochtype,vochno,"
+            MQuery = "Insert Into glmast" & sYearTag & "(brancode,vochtype,vochno,"
             MQuery = MQuery & "iscancel,cancuser,cancdate,entruser,entrdate,docstatus) "
             MQuery = MQuery & "Values(" & Val(brancode.Text) & ",'" & Replace(vochtype.Text, "'", "''") & "',"
             MQuery = MQuery & "'" & Replace(Trim(vochno.Text), "'", "''") & "',"
-            MQuery = MQuery & "0,'','','" & Replace(sUserId, "'", "''") & "','" & Format(Now, "yyyyMMdd hh:mm") & "','OPEN'"
+            MQuery = MQuery & "0,'','','" & Replace(sUserId, "'", "''") & "','" & Format(Now, "yyyyMMdd HH:mm") & "','OPEN'"
             MQuery = MQuery & ")"
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
             If Len(Trim(mErrMessage)) > 0 Then
@@ -108,7 +108,7 @@ Partial Public Class POUpdtPOR
             MQuery = MQuery & "deliverydate='" & Trim(Replace(deliverydate.Text, "'", "")) & "',"
             MQuery = MQuery & "iscancel=" & 0 & ",cancuser='',cancdate=null,"
             MQuery = MQuery & "updtuser='" & Replace(sUserId, "'", "''") & "',"
-            MQuery = MQuery & "updtdate='" & Format(Now, "yyyy/MM/dd hh:mm") & "' where "
+            MQuery = MQuery & "updtdate='" & Format(Now, "yyyy/MM/dd HH:mm") & "' where "
             MQuery = MQuery & "brancode=" & Val(brancode.Text) & " and vochtype='" & Replace(vochtype.Text, "'", "''") & "' and vochno='" & Replace(vochno.Text, "'", "''") & "' "
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
             If Len(Trim(mErrMessage)) > 0 Then
@@ -277,13 +277,13 @@ NxtRec:
             End If
         End If
         If Len(Trim(mErrMessage)) <= 0 Then
-            ' Received quantity is the sum of qty × drcrsign over all non-cancelled rows with the
-            ' same item whose porno is this order's number, whatever their type. This order's own
-            ' line matches too, with sign 1. For example, its own 100 plus another row of 40 with
-            ' sign -1 gives 60.
-            MQuery = "update ictran set porgrnqty=(select sum(isnull(a.qty,0)*isnull(a.drcrsign,0)) from ictran a "
-            MQuery = MQuery & "where isnull(a.iscancel,0)<=0 and a.itemcode=ictran.itemcode "
-            MQuery = MQuery & "and a.porno=ictran.vochno "
+            ' Received quantity is the sum of qty × drcrsign over the non-cancelled stock rows
+            ' (stcktran 1, as the Open Purchase Orders list counts them) with the same item whose
+            ' porno is this order's number. The order's own lines (stcktran 0) do not count. For
+            ' example, a receipt of 40 with sign 1 gives 40.
+            MQuery = "update ictran" & sYearTag & " set porgrnqty=(select sum(isnull(a.qty,0)*isnull(a.drcrsign,0)) from ictran" & sYearTag & " a "
+            MQuery = MQuery & "where isnull(a.iscancel,0)<=0 and isnull(a.stcktran,0)>=1 and a.itemcode=ictran" & sYearTag & ".itemcode "
+            MQuery = MQuery & "and a.porno=ictran" & sYearTag & ".vochno "
             MQuery = MQuery & ") Where isnull(iscancel,0)<=0 and brancode=" & Val(brancode.Text) & " and "
             MQuery = MQuery & "vochtype='" & Replace(vochtype.Text, "'", "''") & "' and vochno='" & Replace(vochno.Text, "'", "''") & "' "
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
@@ -295,7 +295,7 @@ NxtRec:
         If Len(Trim(mErrMessage)) <= 0 Then
             ' Must run after the received-quantity update. For example, porqty 100 less porgrnqty
             ' 60 leaves a balance of 40.
-            MQuery = "update ictran set porbalqty=isnull(porqty,0)-isnull(porgrnqty,0) Where isnull(iscancel,0)<=0 and brancode=" & Val(brancode.Text) & " and "
+            MQuery = "update ictran" & sYearTag & " set porbalqty=isnull(porqty,0)-isnull(porgrnqty,0) Where isnull(iscancel,0)<=0 and brancode=" & Val(brancode.Text) & " and "
             MQuery = MQuery & "vochtype='" & Replace(vochtype.Text, "'", "''") & "' and vochno='" & Replace(vochno.Text, "'", "''") & "' "
             mErrMessage = exec_sql(dsnCompType, dsnCompStr, MQuery)
             If Len(Trim(mErrMessage)) > 0 Then

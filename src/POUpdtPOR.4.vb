@@ -88,7 +88,7 @@ Partial Public Class POUpdtPOR
                             End If
                             If IsDBNull(dtRate.Rows(0).Item("batchrate")) = True Then
                             Else
-                                mpucbr = Val(dtRate.Rows(0).Item("batchrate"))
+                                mPRate = Val(dtRate.Rows(0).Item("batchrate"))
                             End If
                         End If
 

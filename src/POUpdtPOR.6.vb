@@ -402,8 +402,9 @@ Partial Public Class POUpdtPOR
 
         End If
 
+        ' The lines' net total, before the invoice discount (gnetamnt, Gross Amount on the form).
         StrContent.Append("<td align='right' valign='top' style='border: solid 1px blue;'>")
-        StrContent.Append(Format(Math.Round(Val(tnetamnt.Text), 2), "#,##0.00"))
+        StrContent.Append(Format(Math.Round(Val(gnetamnt.Text), 2), "#,##0.00"))
         StrContent.Append("</td>")
 
         StrContent.Append("</tr>")
@@ -503,7 +504,7 @@ Partial Public Class POUpdtPOR
             StrContent.Append("</td>")
 
             StrContent.Append("<td align='right' valign='top' style='border-bottom: solid 1px blue;'>")
-            ' Printed from tnetamnt as it stands; nothing is subtracted here.
+            ' tnetamnt already has the invoice discount taken off.
             StrContent.Append(Format(Math.Round(Val(tnetamnt.Text), 2), "#,##0.00"))
             StrContent.Append("</td>")
 

@@ -38,6 +38,20 @@ Public Class LookupTests
     End Sub
 
     <Fact>
+    Public Sub ControlCodesAreListedByDescription()
+        Seed()
+        Para2Var(Tag())
+        Sql("drop table if exists glcontrols; create table glcontrols (ctrlcode varchar(20), ctrldesc varchar(100), iscancel int, inactive int)")
+        Sql("insert into glcontrols values ('C2','Alpha',0,0),('C1','Beta',0,0)")
+        Dim listed As String = ""
+        WithDialogs(Sub() Assert.Equal("C1", HelpShow("ctrlcode", "x", "", "ctrlcode", "")), Sub(d)
+                                                                                            listed = String.Join(";", Descendants(d).OfType(Of DataGridView).First().Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
+                                                                                            PickRow("C1")(d)
+                                                                                        End Sub)
+        Assert.Equal("C2;C1", listed)
+    End Sub
+
+    <Fact>
     Public Sub SwitchBranchListsTheUsersBranchesAndReloads()
         Seed()
         Sql("insert into glmast (brancode,vochtype,vochno,corrcode) values (2,'POR','26000008','V001')")

@@ -60,7 +60,9 @@ Public Class OrderTests
         AddLine(f, "101", 10, 0)
         AddLine(f, "102", 0, 7)
         f.remarks.Text = "Urgent"
+        Dim hours = {Now.ToString("HH")}
         f.cmdSav.PerformClick()
+        hours = {hours(0), Now.ToString("HH")}
         Assert.Equal("26000001", f.vochno.Text)
         Assert.False(f.cmdSav.Enabled)
         Assert.True(f.cmdEdt.Enabled)
@@ -68,7 +70,12 @@ Public Class OrderTests
         Dim h = Rows("select vochdate,corrcode,prtyname,remarks,entruser,iscancel from glmast where vochno='26000001'")
         Assert.Equal("2026-03-10|V001|Alpha Supplies|Urgent|U1|0", String.Join("|", CDate(h.Rows(0)(0)).ToString("yyyy-MM-dd"), h.Rows(0)(1), h.Rows(0)(2), h.Rows(0)(3), h.Rows(0)(4), h.Rows(0)(5)))
         Dim l = Rows("select tranno,itemcode,qty,porqty,porbalqty from ictran where vochtype='POR' order by tranno")
-        Assert.Equal("1,101,100,100,0;2,102,7,7,0", String.Join(";", l.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(v) CDbl(v))))))
+        ' Entry and update times are saved on the 24-hour clock.
+        Dim t = Rows("select entrdate,updtdate from glmast where vochno='26000001'").Rows(0)
+        Assert.Contains(Mid(t(0), 10, 2), hours)
+        Assert.Contains(Mid(t(1), 12, 2), hours)
+        ' Nothing is received yet, so the whole quantity stays open.
+        Assert.Equal("1,101,100,100,100;2,102,7,7,7", String.Join(";", l.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(v) CDbl(v))))))
         Assert.Equal(2, f.DataGridView1.Rows.Count)
         f.cmdNew.PerformClick()
         f.corrcode.Text = "V002"
@@ -120,14 +127,38 @@ Public Class OrderTests
     Public Sub SaveRecomputesReceivedAndBalance()
         Seed()
         SeedOrder("26000001", "V001", Line(101, 100, 1000))
-        SeedReceipt("26000001", 101, 40, -1)
+        SeedReceipt("26000001", 101, 40)
         Dim f = Launch(extra:="<LINKDOC>26000001</LINKDOC>")
         f.cmdEdt.PerformClick()
         f.cmdSav.PerformClick()
-        ' Its own line (100, sign 1) and the other row (40, sign -1) give 60 received.
+        ' The receipt of 40 is received; the order's own line is not.
         Dim l = Rows("select porqty,porgrnqty,porbalqty from ictran where vochtype='POR'")
-        Assert.Equal("100,60,40", String.Join(",", l.Rows(0).ItemArray.Select(Function(v) CDbl(v))))
+        Assert.Equal("100,40,60", String.Join(",", l.Rows(0).ItemArray.Select(Function(v) CDbl(v))))
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SaveWithAYearSuffixWritesTheYearTables()
+        Seed()
+        For Each t In Split("glaccts,icitems,glmast,ictran", ",")
+            Sql("drop table if exists " & t & "25; create table " & t & "25 as select * from " & t)
+        Next
+        Sql("insert into ictran25 (brancode,vochtype,vochno,tranno,vochdate,locacode,itemcode,qty,stcktran,drcrsign,porno,iscancel) values (1,'GRN','G1',1,'2025-03-12',1,101,4,1,1,'25000001',0)")
+        Dim f = Launch()
+        Try
+            sYearTag = "25"
+            f.cmdNew.PerformClick()
+            f.vochdate.Value = New Date(2025, 3, 10)
+            f.corrcode.Text = "V001"
+            AddLine(f, "101", 1, 0)
+            f.cmdSav.PerformClick()
+            Assert.Equal("25000001|V001|U1", String.Join("|", Rows("select vochno,corrcode,entruser from glmast25").Rows(0).ItemArray))
+            Assert.Equal(0, Rows("select * from glmast").Rows.Count)
+            Assert.Equal("10,4,6", String.Join(",", Rows("select porqty,porgrnqty,porbalqty from ictran25 where vochtype='POR'").Rows(0).ItemArray.Select(Function(v) CDbl(v))))
+        Finally
+            sYearTag = ""
+            f.Close()
+        End Try
     End Sub
 
     <Fact>
@@ -161,6 +192,24 @@ Public Class OrderTests
         Assert.Equal("", f.vochno.Text)
         Assert.Equal(0, f.DataGridView1.Rows.Count)
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CancelRollsBackEveryStepWhenOneFails()
+        Seed()
+        SeedOrder("26000001", "V001", Line(101, 20, 200))
+        Sql("insert into gltran (brancode,vochtype,vochno,acctcode,amount,iscancel) values (1,'POR','26000001','V001',200,0)")
+        ' The header update, the last step, is refused.
+        Sql("alter table glmast add constraint nocancel check (iscancel is null or iscancel<>1)")
+        Try
+            Dim f = Launch(extra:="<LINKDOC>26000001</LINKDOC>")
+            WithDialogs(Sub() f.cmdDel.PerformClick(), Press("Yes"))
+            Assert.Contains("nocancel", f.txtMessage.Text)
+            Assert.Equal("0|0|0", String.Join("|", Rows("select (select sum(iscancel) from glmast),(select sum(iscancel) from ictran),(select sum(iscancel) from gltran)").Rows(0).ItemArray.Select(Function(v) CDbl(v))))
+            f.Close()
+        Finally
+            Sql("alter table glmast drop constraint nocancel")
+        End Try
     End Sub
 
     <Fact>

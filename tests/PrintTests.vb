@@ -25,7 +25,7 @@ Public Class PrintTests
         f.cmdSav.PerformClick()
         Dim html = PrintHtml(f)
         For Each part In {"Test Trading", "POR - 1-26000001", "10-Mar-2026", "V001", "Alpha Supplies", "0300-1",
-                          "A-101", "Copier Paper", "B-102", "Ball Pen", "SalesTax%", "Total: ", "3,700.00", "425.00",
+                          "A-101", "Copier Paper", "B-102", "Ball Pen", "SalesTax%", "Total: ", "3,700.00", "425.00", "4,125.00",
                           "Less: Invoice Discount : 10 % ", "-412.00", "Value After Discount : ", "3,713.00",
                           "Add: Cartage : ", "75.00", "Net Amount : ", "3,788.00"}
             Assert.Contains(part, html)

@@ -103,8 +103,8 @@ Module Orders
     End Sub
 
     ''' <summary>A goods receipt against an order: a stock line carrying the order's number.</summary>
-    Public Sub SeedReceipt(ByVal porno As String, ByVal itemcode As Integer, ByVal qty As Double, Optional ByVal sign As Integer = 1)
-        Sql("insert into ictran (brancode,vochtype,vochno,tranno,vochdate,locacode,itemcode,qty,stcktran,drcrsign,porno,iscancel) values (1,'GRN','G' || ?,1,'2026-03-05',1,?,?,1,?,?,0)", porno, itemcode, qty, sign, porno)
+    Public Sub SeedReceipt(ByVal porno As String, ByVal itemcode As Integer, ByVal qty As Double)
+        Sql("insert into ictran (brancode,vochtype,vochno,tranno,vochdate,locacode,itemcode,qty,stcktran,drcrsign,porno,iscancel) values (1,'GRN','G' || ?,1,'2026-03-05',1,?,?,1,1,?,0)", porno, itemcode, qty, porno)
     End Sub
 
     Public Function Line(ByVal itemcode As Integer, ByVal qty As Double, ByVal netamnt As Double) As Object()
