@@ -9,17 +9,18 @@ Module DBFunctions
     Public sServerUid As String = "dbo"
     Public sRelDTTM As String
 
-    ' Set between BeginTran and EndTran: exec_sql then runs on this connection, in this transaction.
-    Private tranCon As DbConnection
+    ' Set between BeginTran and EndTran: exec_sql then runs on its connection, in this transaction.
     Private tranObj As DbTransaction
 
+    Private Function OpenConnection(ByVal m_type As String, ByVal m_str As String) As DbConnection
+        OpenConnection = DbProviderFactories.GetFactory(m_type).CreateConnection()
+        OpenConnection.ConnectionString = m_str
+        OpenConnection.Open()
+    End Function
+
     Private Function OpenCommand(ByVal m_type As String, ByVal m_str As String, ByVal m_query As String, ByVal m_values() As Object) As DbCommand
-        Dim con As DbConnection = tranCon
-        If tranObj Is Nothing Then
-            con = DbProviderFactories.GetFactory(m_type).CreateConnection()
-            con.ConnectionString = m_str
-            con.Open()
-        End If
+        Dim con As DbConnection
+        If tranObj Is Nothing Then con = OpenConnection(m_type, m_str) Else con = tranObj.Connection
         Dim cmd As DbCommand = con.CreateCommand()
         cmd.Transaction = tranObj
         cmd.CommandText = m_query
@@ -73,10 +74,7 @@ Module DBFunctions
     ''' </summary>
     Public Sub BeginTran(ByVal m_type As String, ByVal m_str As String)
         Try
-            tranCon = DbProviderFactories.GetFactory(m_type).CreateConnection()
-            tranCon.ConnectionString = m_str
-            tranCon.Open()
-            tranObj = tranCon.BeginTransaction()
+            tranObj = OpenConnection(m_type, m_str).BeginTransaction()
         Catch ex As Exception
             tranObj = Nothing
         End Try
@@ -88,12 +86,13 @@ Module DBFunctions
     Public Function EndTran(ByVal m_error As String) As String
         EndTran = m_error
         If tranObj Is Nothing Then Exit Function
+        Dim con As DbConnection = tranObj.Connection
         Try
             If Len(Trim(m_error)) <= 0 Then tranObj.Commit() Else tranObj.Rollback()
         Catch ex As Exception
             EndTran = ex.Message
         End Try
-        tranCon.Close()
+        con.Close()
         tranObj = Nothing
     End Function
 

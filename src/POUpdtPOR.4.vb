@@ -190,7 +190,8 @@ Partial Public Class POUpdtPOR
     End Sub
     ''' <summary>
     ''' In add or edit mode, shows the clicked line's item and its stock per store, as ActiForm
-    ''' does.
+    ''' does. Under Mono, CellClick runs before a click moves the current row, so its own refresh
+    ''' still shows the line that was current before.
     ''' </summary>
     Private Sub DataGridView1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridView1.Click
         If AddMode < 1 Or DataGridView1.CurrentRow Is Nothing Then Exit Sub

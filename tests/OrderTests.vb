@@ -60,9 +60,9 @@ Public Class OrderTests
         AddLine(f, "101", 10, 0)
         AddLine(f, "102", 0, 7)
         f.remarks.Text = "Urgent"
-        Dim hours = {Now.ToString("HH")}
+        Dim hourBefore = Now.ToString("HH")
         f.cmdSav.PerformClick()
-        hours = {hours(0), Now.ToString("HH")}
+        Dim hours = {hourBefore, Now.ToString("HH")}
         Assert.Equal("26000001", f.vochno.Text)
         Assert.False(f.cmdSav.Enabled)
         Assert.True(f.cmdEdt.Enabled)
