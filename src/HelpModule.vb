@@ -46,7 +46,7 @@ Module HelpModule
 		sHelpText = ""
 		sHelpExst = False
 		' The caption defaults to the type name and is replaced by each matched case.
-		sHelpCapt = (memVar)
+		sHelpCapt = memVar
 		sHelpRSet = ""
 		sHelpCurrValu = currValu
 		sHelpCol = 0
@@ -667,7 +667,6 @@ Module HelpModule
 		' The result is read only from the module globals after the dialog closes. A pick counts
 		' only if something set sHelpSele True and put the code in sHelpText. Otherwise the caller
 		' gets currValu, which some cases have already blanked.
-		HelpShow = (sHelpSele)
 		If sHelpSele = True Then
 			HelpShow = sHelpText
 		Else

@@ -4,7 +4,6 @@ Module ICModule
     Public Function CalcCostRate(ByVal m_brancode As Decimal,
                                  ByVal m_itemcode As String) As Decimal
         CalcCostRate = CDec(0)
-        CalcCostRate = CDec(0)
 
 
 
@@ -28,7 +27,8 @@ Module ICModule
 
         Dim dt As DataTable = getdata(dsnCompType, dsnCompStr, mQuery)
         ' No rows or a null rate leaves the result at 0.
-        If dt.Rows.Count < 1 Then : Exit Function
+        If dt.Rows.Count < 1 Then
+            Exit Function
         ElseIf IsDBNull(dt.Rows(0)("costrate")) Then
         Else
             CalcCostRate = CDec(Val(dt.Rows(0)("costrate")))
@@ -40,7 +40,6 @@ Module ICModule
                                 ByVal m_itemcode As String,
                                 ByVal m_vochtype As String,
                                 ByVal m_vochno As String) As Decimal
-        GetCostRate = CDec(0)
         GetCostRate = CDec(0)
 
         mQuery = "Select * from icitemrate" & sYearTag & " where itemcode='" & Replace(Trim(m_itemcode), "'", "''") & "' "

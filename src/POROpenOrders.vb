@@ -10,7 +10,7 @@ Public Class POROpenOrders
         Dim keypressed As Keys = CType(msg.WParam.ToInt32(), System.Windows.Forms.Keys)
         If keypressed = Keys.Enter Then
             Dim controlname As String
-            controlname = Me.ActiveControl.GetType().Name.Trim.ToString.ToUpper
+            controlname = Me.ActiveControl.GetType().Name.ToUpper
             Select Case controlname
                 Case "TextBox".ToUpper
                     SendKeys.Send("{tab}")
@@ -27,14 +27,14 @@ Public Class POROpenOrders
         End If
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
-    Private Sub GLTranlist_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub POROpenOrders_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         brancode.Text = sBranCode
         AutoRefresh.Checked = sFindAutoRefr
         If AutoRefresh.Checked Then
             Find_Now()
         End If
     End Sub
-    Private Sub GLTranlist_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    Private Sub POROpenOrders_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Find_Now()
@@ -92,7 +92,6 @@ Public Class POROpenOrders
         mFindQuery += "having sum(isnull(dt.porqty,0)-isnull(dt.grnqty,0))>0 "
         mFindQuery += "order by 1 desc "
 
-        dtFindHelpData = New DataTable("FindHelpData")
         dtFindHelpData = getdata(dsnCompType, dsnCompStr, mFindQuery)
         FindGrid.DataSource = dtFindHelpData.DefaultView
     End Sub
@@ -104,7 +103,6 @@ Public Class POROpenOrders
     Private Sub FindGrid_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles FindGrid.CellDoubleClick
         If FindGrid.Rows.Count > 0 Then
             If Not (e.RowIndex < 0) Then
-                Dim newStr As String = ""
                 With FindGrid
                     sFindVochType = vochtype.Text
                     sFindVochNo = CStr(.Rows(e.RowIndex).Cells(0).Value)
