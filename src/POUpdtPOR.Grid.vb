@@ -64,7 +64,6 @@ Partial Public Class POUpdtPOR
                         Else
                             DataGridView1.CurrentRow.Cells("staxpct").Value = Val(dtItems.Rows(0).Item("staxpct"))
                         End If
-                        Dim mpucbr As String = ""
                         Dim mPRate As Double = 0
                         If IsDBNull(dtItems.Rows(0).Item("purcprice")) = True Then
                         Else

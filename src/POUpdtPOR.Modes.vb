@@ -1,4 +1,3 @@
-Imports VB = Microsoft.VisualBasic
 Imports MySql.Data.MySqlClient
 
 Partial Public Class POUpdtPOR
@@ -54,13 +53,6 @@ Partial Public Class POUpdtPOR
         measunit.Visible = AddMode >= 1
 
         cartamnt.ReadOnly = AddMode < 1
-
-        txtpacksize.Visible = AddMode >= 1
-        txtwtpunit.Visible = AddMode >= 1
-        txtpkngunit.Visible = AddMode >= 1
-        packsize.Visible = AddMode >= 1
-        measunit.Visible = AddMode >= 1
-        pkngunit.Visible = AddMode >= 1
 
         invdisca.ReadOnly = AddMode < 1
         invdiscp.ReadOnly = AddMode < 1
@@ -149,7 +141,6 @@ Partial Public Class POUpdtPOR
             AddMode = VariantType.Null
             CurRec = VariantType.Empty
             InitReco()
-        Else
         End If
 
     End Sub
@@ -168,9 +159,8 @@ Partial Public Class POUpdtPOR
 
         If AddMode <> VariantType.Empty Then Exit Sub
 
-        Dim x, MDate
+        Dim x
 
-        MDate = vochdate.Value
         ' An earlier failure (misErrors > 0) stops the action before the prompt appears.
         If misErrors > 0 Then Exit Sub
 
@@ -220,9 +210,8 @@ Partial Public Class POUpdtPOR
         TabControl1.SelectedTab = TabPage1
 
         If AddMode = VariantType.Empty Then
-            Dim x, MDate
+            Dim x
 
-            MDate = vochdate.Value
             If misErrors > 0 Then Exit Sub
 
             x = MsgBox("Are You Sure, Cancel this document ?", vbYesNo, "Question")

@@ -16,7 +16,7 @@ Partial Public Class POUpdtPOR
         ' Val turns the branch text into a number, so non-numeric text becomes 0 and matches no
         ' branch.
         MQuery = "Select * from adbranches where brancode=" & Val(brancode.Text) & " "
-        Dim DTable As DataTable = DBFunctions.getdata(DBFunctions.dsnCompType, DBFunctions.dsnCompStr, MQuery)
+        Dim DTable As DataTable = getdata(dsnCompType, dsnCompStr, MQuery)
         ' Only the first matching branch row is read. When none is found, every branch field stays
         ' an empty string and the document still builds.
         If DTable.Rows.Count > 0 Then
@@ -32,7 +32,6 @@ Partial Public Class POUpdtPOR
                 MTaxRegNo = Trim(DTable.Rows(0)("taxregno"))
             End If
         End If
-        Dim strReportFileName As String = ""
         Dim StrContent As New System.Text.StringBuilder
         StrContent.Append("<html xmlns='http://www.w3.org/1999/xhtml'>")
         StrContent.Append("<head>")
@@ -82,7 +81,7 @@ Partial Public Class POUpdtPOR
         StrContent.Append("<td width='10%'>")
         StrContent.Append("</td>")
         StrContent.Append("<td width='80%'>")
-        StrContent.Append("<span style='font-size:20px;font-weight:bold;align:center;text-align:center;'>" & DLLModule.sCompName & "</span><br />")
+        StrContent.Append("<span style='font-size:20px;font-weight:bold;align:center;text-align:center;'>" & sCompName & "</span><br />")
         StrContent.Append("</td>")
         StrContent.Append("</tr>")
         StrContent.Append("</table>")
@@ -632,8 +631,6 @@ Partial Public Class POUpdtPOR
         StrContent.Append("</body>")
         StrContent.Append("</html>")
 
-        strReportFileName = StrContent.ToString
-
-        ConvertToHtmlFileTAX = strReportFileName
+        ConvertToHtmlFileTAX = StrContent.ToString
     End Function
 End Class

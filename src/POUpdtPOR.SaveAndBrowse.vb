@@ -2,8 +2,6 @@ Option Strict Off
 Option Explicit On
 
 
-Imports DBNETFRAME.FINCLASS.FINCLS
-
 Partial Public Class POUpdtPOR
     Inherits System.Windows.Forms.Form
 
@@ -14,12 +12,11 @@ Partial Public Class POUpdtPOR
     ''' earlier steps applied.
     ''' </summary>
     Private Sub cmdsav_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSav.Click
-        Dim mCurDate As String
         Dim dt_temp As DataTable
 
         ' Reloads party name and phone from the account master, so the header stores current
         ' values. If the account is not found, whatever is typed in those boxes is kept.
-        MQuery = "Select * from glaccts" & DLLModule.sYearTag & " where brancode=" & Val(brancode.Text) & " and acctcode='" & Replace(corrcode.Text, "'", "''") & "' "
+        MQuery = "Select * from glaccts" & sYearTag & " where brancode=" & Val(brancode.Text) & " and acctcode='" & Replace(corrcode.Text, "'", "''") & "' "
         dt_temp = getdata(dsnCompType, dsnCompStr, MQuery)
         If dt_temp.Rows.Count < 1 Then
         Else
@@ -37,28 +34,21 @@ Partial Public Class POUpdtPOR
         ' per save.
         misErrors = 0
         If misErrors <= 0 And IsDBNull(vochdate.Value) Then
-            Dim iResp As VariantType
-            iResp = MsgBox("Date not properly entered!", MsgBoxStyle.OkOnly, "WARNING")
+            MsgBox("Date not properly entered!", MsgBoxStyle.OkOnly, "WARNING")
             misErrors = misErrors + 1
         End If
         If misErrors <= 0 And DataGridView1.Rows.Count <= 0 Then
-            Dim iresp As VariantType
-            iresp = MsgBox("No Child Transactions exist, save will not process further", MsgBoxStyle.OkOnly, "WARNING")
+            MsgBox("No Child Transactions exist, save will not process further", MsgBoxStyle.OkOnly, "WARNING")
             misErrors = misErrors + 1
         End If
         If misErrors <= 0 And Len(Trim(corrcode.Text)) <= 0 Then
-            Dim iResp As VariantType
-            iResp = MsgBox("Invalid Party Code, Document cannot be Saved!", MsgBoxStyle.OkOnly, "WARNING")
+            MsgBox("Invalid Party Code, Document cannot be Saved!", MsgBoxStyle.OkOnly, "WARNING")
             misErrors = misErrors + 1
         End If
         If misErrors > 0 Then
             vochdate.Focus()
             Exit Sub
         End If
-        txtMessage.Text = ""
-        misErrors = 0
-        mErrMessage = ""
-        mCurDate = Format(vochdate.Value, "yyyyMMdd")
         txtMessage.Text = ""
         misErrors = 0
         mErrMessage = ""
@@ -89,7 +79,7 @@ Partial Public Class POUpdtPOR
         End If
         If Len(Trim(mErrMessage)) <= 0 Then
             MQuery = "Update glmast" & sYearTag & " Set "
-            MQuery = MQuery & "vochdate='" & Format(vochdate.Value, "yyyy/MM/dd").ToString & "',"
+            MQuery = MQuery & "vochdate='" & Format(vochdate.Value, "yyyy/MM/dd") & "',"
             MQuery = MQuery & "corrcode='" & Replace(corrcode.Text, "'", "''") & "',"
             ' Quotes are removed from these free-text fields rather than doubled, so stored text
             ' never contains an apostrophe.
@@ -106,7 +96,7 @@ Partial Public Class POUpdtPOR
             MQuery = MQuery & "payterms='" & Trim(Replace(payterms.Text, "'", "")) & "',"
             MQuery = MQuery & "deliveryplace='" & Trim(Replace(deliveryplace.Text, "'", "")) & "',"
             MQuery = MQuery & "deliverydate='" & Trim(Replace(deliverydate.Text, "'", "")) & "',"
-            MQuery = MQuery & "iscancel=" & 0 & ",cancuser='',cancdate=null,"
+            MQuery = MQuery & "iscancel=0,cancuser='',cancdate=null,"
             MQuery = MQuery & "updtuser='" & Replace(sUserId, "'", "''") & "',"
             MQuery = MQuery & "updtdate='" & Format(Now, "yyyy/MM/dd HH:mm") & "' where "
             MQuery = MQuery & "brancode=" & Val(brancode.Text) & " and vochtype='" & Replace(vochtype.Text, "'", "''") & "' and vochno='" & Replace(vochno.Text, "'", "''") & "' "
@@ -140,12 +130,8 @@ Partial Public Class POUpdtPOR
                 If Val(DataGridView1.Rows(I).Cells("itemcode").Value) = 0 Then
                     GoTo NxtRec
                 End If
-                Dim iitemcode, iqty, iratepur, iamtpur As Double
-                iitemcode = 0 : iqty = 0 : iratepur = 0 : iamtpur = 0
-                If IsDBNull(DataGridView1.Rows(I).Cells("itemcode").Value) Then
-                Else
-                    iitemcode = Val(DataGridView1.Rows(I).Cells("itemcode").Value)
-                End If
+                Dim iqty, iratepur, iamtpur As Double
+                iqty = 0 : iratepur = 0 : iamtpur = 0
                 If IsDBNull(DataGridView1.Rows(I).Cells("QTY").Value) Then
                 Else
                     iqty = Val(DataGridView1.Rows(I).Cells("QTY").Value)
@@ -173,7 +159,7 @@ Partial Public Class POUpdtPOR
                 MSQL = MSQL & "iscancel) "
                 MSQL = MSQL & "Values(" & Val(brancode.Text) & ",'" & Replace(vochtype.Text, "'", "''") & "','" & Replace(vochno.Text, "'", "''") & "',"
                 MSQL = MSQL & mtranno & ","
-                MSQL = MSQL & "'" & Format(vochdate.Value, "yyyy/MM/dd").ToString & "',"
+                MSQL = MSQL & "'" & Format(vochdate.Value, "yyyy/MM/dd") & "',"
                 If IsDBNull(DataGridView1.Rows(I).Cells("itemcode").Value) Then
                     MSQL = MSQL & "0,"
                 Else
@@ -310,7 +296,7 @@ NxtRec:
         Else
             ' Keeps the order date for the next entry, then leaves add mode and reloads the form.
             mCurrDate = vochdate.Value
-            AddMode = 0 : CurRec = vbNull
+            AddMode = VariantType.Empty : CurRec = vbNull
             Call RefrForm()
             Call ActiForm()
             Exit Sub
@@ -318,7 +304,7 @@ NxtRec:
     End Sub
     Private Sub cmdrev_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRev.Click
         ' Discards unsaved edits by reloading the current order number from the database.
-        CurRec = 0 : AddMode = 0
+        CurRec = VariantType.Empty : AddMode = VariantType.Empty
         InitReco()
     End Sub
     Private Sub cmdFind_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFind.Click
@@ -329,7 +315,7 @@ NxtRec:
         mhelp = HelpShow("vochno", Me.Name, vochtype.Text, "vochno", "")
         If Len(Trim(mhelp)) = 0 Then Exit Sub
         vochno.Text = mhelp
-        AddMode = 0
+        AddMode = VariantType.Empty
         InitReco()
     End Sub
 
@@ -355,7 +341,7 @@ NxtRec:
         mhelp = IIf(IsDBNull(dttemp.Rows(0)("vochno")) = True, "", dttemp.Rows(0)("vochno"))
         If Len(Trim(mhelp)) = 0 Then Exit Sub
         vochno.Text = mhelp
-        AddMode = 0
+        AddMode = VariantType.Empty
         InitReco()
     End Sub
 
@@ -378,7 +364,7 @@ NxtRec:
         mhelp = IIf(IsDBNull(dttemp.Rows(0)("vochno")) = True, "", dttemp.Rows(0)("vochno"))
         If Len(Trim(mhelp)) = 0 Then Exit Sub
         vochno.Text = mhelp
-        AddMode = 0
+        AddMode = VariantType.Empty
         InitReco()
     End Sub
 

@@ -45,7 +45,6 @@ Partial Public Class POUpdtPOR
         On Error GoTo 0
     End Sub
     Private Sub ShowStock()
-        Dim i As Integer = 0
         ' Stock is qty times drcrsign, summed per branch and store, counting only non-cancelled
         ' stock transactions dated up to the voucher date.
         MQuery = "select a.brancode,a.locacode,b.LocaDesc as StoreName,sum(isnull(a.qty,0)*isnull(a.drcrsign,0)) as Stock "
@@ -55,8 +54,8 @@ Partial Public Class POUpdtPOR
         MQuery = MQuery & "where (a.iscancel is null or a.iscancel<=0) and a.stcktran=1 and a.itemcode=" & Val(itemcode.Text) & " "
         MQuery = MQuery & "and a.vochdate<='" & Format(vochdate.Value, sDtQuery) & "' "
         MQuery = MQuery & "group by a.brancode,a.locacode,b.locadesc order by a.brancode,a.locacode "
-        Dim dtTable As DataTable = getdata(dsnCompType, dsnCompStr, MQuery)
-        GridStock.DataSource = dtTable
+        Dim dtStock As DataTable = getdata(dsnCompType, dsnCompStr, MQuery)
+        GridStock.DataSource = dtStock
         GridStock.Refresh()
         With GridStock
             ' The codes stay in the data source but are hidden from view.
@@ -88,7 +87,6 @@ Partial Public Class POUpdtPOR
         Else
             pkngunit.Text = Trim(itemtable.Rows(0).Item("pkngunit"))
         End If
-        On Error GoTo 0
     End Sub
     Private Sub cmdSwBranch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSwBranch.Click
         ' Branch switching is allowed only when AddMode is not positive, because InitReco reloads
@@ -138,10 +136,9 @@ Partial Public Class POUpdtPOR
             .ShowDialog()
         End With
         If Not sHelpSele Then Exit Sub
-        Dim brhcode_Click As String = ""
-        brhcode_Click = sHelpText
-        If Not (Len(Trim(brhcode_Click)) <> 0) Then Exit Sub
-        vochno.Text = brhcode_Click
+        Dim mhelp As String = sHelpText
+        If Len(Trim(mhelp)) = 0 Then Exit Sub
+        vochno.Text = mhelp
         ' Sets AddMode to 0 before the selected order is loaded.
         AddMode = Nothing
         InitReco()
@@ -197,12 +194,9 @@ Partial Public Class POUpdtPOR
             MsgBox("Data not exist for selected criteria")
             Exit Sub
         End If
-        Dim compname As String = Trim(scompnameprint)
         If destout = 2 Then
             Me.Cursor = Cursors.Default
-            Dim htmlContent As String = ""
-            htmlContent = ConvertToHtmlFileTAX(1)
-            Me.Cursor = Cursors.Default
+            Dim htmlContent As String = ConvertToHtmlFileTAX(1)
             With New ShowHTMLRpt
                 .brancode.Text = brancode.Text
                 .doctype.Text = vochtype.Text
@@ -212,9 +206,7 @@ Partial Public Class POUpdtPOR
             End With
         Else
             Me.Cursor = Cursors.Default
-            Dim htmlContent As String = ""
-            htmlContent = ConvertToHtmlFileTAX(0)
-            Me.Cursor = Cursors.Default
+            Dim htmlContent As String = ConvertToHtmlFileTAX(0)
             With New ShowHTMLRpt
                 .brancode.Text = brancode.Text
                 .doctype.Text = vochtype.Text

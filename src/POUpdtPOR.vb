@@ -1,11 +1,5 @@
 Imports MySql.Data.MySqlClient
-Imports VB = Microsoft.VisualBasic
-Imports System.Windows.Forms
-Imports System.Windows.Forms.SendKeys
 Imports System.IO
-Imports System.Data
-Imports System.Drawing.Image
-Imports System.Drawing.Printing
 Partial Public Class POUpdtPOR
     Inherits System.Windows.Forms.Form
 
@@ -55,7 +49,7 @@ Partial Public Class POUpdtPOR
             Case Keys.Return
 
                 ' Both sides are upper-cased, so "Checkbox" still matches the CheckBox type name.
-                Select Case ActiveControl.GetType.Name.Trim.ToString.ToUpper
+                Select Case ActiveControl.GetType.Name.ToUpper
 
                     Case "NumericUpDown".ToUpper
                         Call SendKeys.Send("{tab}")
@@ -100,7 +94,7 @@ Partial Public Class POUpdtPOR
         End Select
 
     End Function
-    Private Sub OEUpdtSLS_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub POUpdtPOR_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim vMn As String = ""
         Dim vMnFileName As String
         Dim vMnVersion As Object
@@ -123,26 +117,21 @@ Partial Public Class POUpdtPOR
         CurRec = Nothing
         AddMode = Nothing
         vochtype.Text = sFormpara
-        ' Today's date is kept as a string in the default format and becomes the date of a new
-        ' voucher in RefrForm.
-        mCurrDate = Format(Date.Now, sDTDefaultFMT).ToString
+        ' Today's date, passed through the default format so that the time of day is dropped,
+        ' becomes the date of a new voucher in RefrForm.
+        mCurrDate = Format(Date.Now, sDTDefaultFMT)
         Me.KeyPreview = True
         ' The branch switch button is shown only when the company has more than one branch.
         cmdSwBranch.Visible = (snoofbranches > 1)
         brancode.Text = sBranCode
-        CurRec = Nothing
-        AddMode = Nothing
         ' When a linked document number is passed in, it is preset so that InitReco loads that
         ' voucher. Otherwise the number is cleared and the form opens blank.
         If Len(Trim(sLinkDoc)) <> 0 Then
             TabControl1.SelectedTab = TabPage1
-            brancode.Text = sBranCode
             vochno.Text = sLinkDoc
         Else
-            brancode.Text = sBranCode
             Call RefrRows()
         End If
-        AddMode = Nothing
         Call InitReco()
     End Sub
     Private Sub RefrRows()
@@ -187,13 +176,12 @@ Partial Public Class POUpdtPOR
             telno.Text = ""
             remarks.Text = ""
             remarksheading.Text = ""
-            tamount.Text = CInt(0)
-            tamount.Text = CInt(0)
-            tdiscamnt.Text = CInt(0)
-            invdiscp.Text = CInt(0)
-            invdisca.Text = CInt(0)
-            cartamnt.Text = CInt(0)
-            tstaxamnt.Text = CInt(0)
+            tamount.Text = 0
+            tdiscamnt.Text = 0
+            invdiscp.Text = 0
+            invdisca.Text = 0
+            cartamnt.Text = 0
+            tstaxamnt.Text = 0
             shipmethod.Text = ""
             shipterms.Text = ""
             payterms.Text = ""
@@ -204,7 +192,7 @@ Partial Public Class POUpdtPOR
             If CInt(CurRec) <= 0 Then
                 If AddMode = vbNull Then
                     vochno.Text = "**NEW**"
-                    vochdate.Value = Format(mCurrDate, sDTDefaultFMT).ToString
+                    vochdate.Value = Format(mCurrDate, sDTDefaultFMT)
                 End If
             Else
                 If Len(Trim(vochno.Text)) <> 0 Then
@@ -225,7 +213,7 @@ Partial Public Class POUpdtPOR
                         End If
                         If IsDBNull(MDTTemp.Rows(0)("vochdate")) = True Then
                         Else
-                            vochdate.Value = Format(MDTTemp.Rows(0)("vochdate"), sDTDefaultFMT).ToString
+                            vochdate.Value = Format(MDTTemp.Rows(0)("vochdate"), sDTDefaultFMT)
                         End If
                         If IsDBNull(MDTTemp.Rows(0)("corrcode")) = True Then
                             corrcode.Text = ""
@@ -243,7 +231,7 @@ Partial Public Class POUpdtPOR
                             remarksheading.Text = MDTTemp.Rows(0)("remarksheading")
                         End If
                         If IsDBNull(MDTTemp.Rows(0)("cartamnt")) = True Then
-                            cartamnt.Text = CInt(0)
+                            cartamnt.Text = 0
                         Else
                             cartamnt.Text = Val(MDTTemp.Rows(0)("cartamnt"))
                         End If
